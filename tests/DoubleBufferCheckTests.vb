@@ -16,6 +16,7 @@ Public Class DoubleBufferCheckTests
         Dim picture As PictureBox = Find(Of PictureBox)(form, "picScreen")
         Dim start As Button = Find(Of Button)(form, "button1")
         NextPlot(picture, StartForPlot(start, picture, 6), 6)
+        Assert.False(start.Enabled)
 
         Find(Of Button)(form, "Button2").PerformClick()
         AssertStill(picture)

@@ -134,6 +134,7 @@ Public Class Form1
             MessageBox.Show("D2K_AI_ContReadChannel error!")
             Exit Sub
         End If
+        button1.Enabled = False
         Timer1.Enabled = True
     End Sub
 

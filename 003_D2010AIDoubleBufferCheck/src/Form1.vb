@@ -149,6 +149,7 @@ Public Class Form1
         'Check AI acquisition status
         ErrorCode = D2K_DASK.D2K_AI_AsyncDblBufferHalfReady(m_dev, Wrap, quadStatus)
         If (ErrorCode < 0) Then
+            Timer1.Enabled = False
             MessageBox.Show("D2K_AI_AsyncCheck error!")
             Exit Sub
         End If
@@ -163,6 +164,7 @@ Public Class Form1
             End If
 
             If (ErrorCode < 0) Then
+                Timer1.Enabled = False
                 MessageBox.Show("D2K_AI_ContVScale error!")
                 Exit Sub
             End If

@@ -39,15 +39,15 @@ Partial Public Class Form1
         Dim height As Long = picScreen.Height
         Dim channel_index As Long
         Dim index As Long
-        Dim y1(xchnl - 1) As Long
-        Dim y2(xchnl - 1) As Long
+        Dim last_x(xchnl - 1) As Long
+        Dim last_y(xchnl - 1) As Long
         Dim x As Long
         Dim y As Long
 
         For channel_index = 0 To xchnl - 1 Step 1
             ' -1 means there is no previous point yet, so the first sample draws no line.
-            y1(channel_index) = -1
-            y2(channel_index) = -1
+            last_x(channel_index) = -1
+            last_y(channel_index) = -1
         Next channel_index
 
         Using gr As Graphics = Graphics.FromImage(picScreen.Image)
@@ -55,9 +55,9 @@ Partial Public Class Form1
 
             For index = 0 To acq_count - 1 Step 1
                 channel_index = 0
-                Dim count As Long = index Mod acq_count
+                Dim data_index As Long = index Mod acq_count
                 If (channel_index <> 0) Then
-                    x = y1(0)
+                    x = last_x(0)
                 Else
                     ' Spreads the points across the full width. Index 0 gives x=0 and index
                     ' acq_count-1 gives x=width.
@@ -65,13 +65,13 @@ Partial Public Class Form1
                 End If
                 ' Maps ±10 V onto the full height. With height 185 and 5 V, y = 92.5 - 46.25,
                 ' which rounds to 46.
-                y = CLng(height / 2 - (voltage_array(count) * height) / 20.0)
+                y = CLng(height / 2 - (voltage_array(data_index) * height) / 20.0)
 
-                If (y2(channel_index) <> -1) Then
-                    gr.DrawLine(Pens.Yellow, y1(channel_index), y2(channel_index), x, y)
+                If (last_y(channel_index) <> -1) Then
+                    gr.DrawLine(Pens.Yellow, last_x(channel_index), last_y(channel_index), x, y)
                 End If
-                y1(channel_index) = x
-                y2(channel_index) = y
+                last_x(channel_index) = x
+                last_y(channel_index) = y
             Next index
 
             picScreen.Invalidate()
@@ -130,8 +130,8 @@ Partial Public Class Form1
         button1.Enabled = False
         Button2.Enabled = True
 
-        Dim ScanIntervals As UShort
-        Dim SampIntervals As UShort
+        Dim BufferId0 As UShort
+        Dim BufferId1 As UShort
         Dim ProgCount As UShort
         Dim ret As Short
 
@@ -166,13 +166,13 @@ Partial Public Class Form1
             Return
         End If
 
-        ret = D2K_AI_ContBufferSetup(m_dev, data_buffer_0, 4000, ScanIntervals)
+        ret = D2K_AI_ContBufferSetup(m_dev, data_buffer_0, 4000, BufferId0)
         If ret < 0 Then
             MessageBox.Show(("D2K_AI_ContBufferSetup error!"))
             Return
         End If
 
-        ret = D2K_AI_ContBufferSetup(m_dev, data_buffer_1, 4000, SampIntervals)
+        ret = D2K_AI_ContBufferSetup(m_dev, data_buffer_1, 4000, BufferId1)
         If ret < 0 Then
             MessageBox.Show(("D2K_AI_ContBufferSetup error!"))
             Return
@@ -180,7 +180,7 @@ Partial Public Class Form1
         ' Restarts at zero so the first callback reads data_buffer_0.
         index = 0
 
-        ret = D2K_AI_ContReadChannel(m_dev, 0, ScanIntervals, 4000, 400, 400, 2)
+        ret = D2K_AI_ContReadChannel(m_dev, 0, BufferId0, 4000, 400, 400, 2)
         If (ret < 0) Then
             MessageBox.Show(("D2K_AI_ContReadChannel error!"))
             Return

@@ -100,7 +100,7 @@ Public Class Form1
     End Sub
     Private Sub button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles button1.Click
         Dim err As Int16
-        Dim sample_rate As UInt16
+        Dim buffer_id As UInt16
 
         D2K_DASK.D2K_AI_EventCallBack_x64(m_dev, 1, 0, m_del)
 
@@ -117,14 +117,14 @@ Public Class Form1
         End If
 
         err = D2K_DASK.D2K_AI_ContBufferSetup(m_dev, _
-       Me.data_buffer, 1000, sample_rate)
+       Me.data_buffer, 1000, buffer_id)
         If (err < 0) Then
             MessageBox.Show("D2K_AI_ContBufferSetup error!")
             Exit Sub
         End If
 
         err = D2K_DASK.D2K_AI_ContReadChannel(m_dev, _
-        0, sample_rate, 1000, 400, 400, 2)
+        0, buffer_id, 1000, 400, 400, 2)
         If (err < 0) Then
             MessageBox.Show("D2K_AI_ContReadChannel error!")
             Exit Sub

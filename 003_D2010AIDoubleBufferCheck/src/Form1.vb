@@ -140,22 +140,22 @@ Public Class Form1
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Dim ErrorCode As Short
-        Dim Wrap As Byte
+        Dim HalfReady As Byte
         Dim quadStatus As Byte
 
         ' A tick already queued may still arrive after Stop.
         If fstop = 1 Then Exit Sub
 
         'Check AI acquisition status
-        ErrorCode = D2K_DASK.D2K_AI_AsyncDblBufferHalfReady(m_dev, Wrap, quadStatus)
+        ErrorCode = D2K_DASK.D2K_AI_AsyncDblBufferHalfReady(m_dev, HalfReady, quadStatus)
         If (ErrorCode < 0) Then
             Timer1.Enabled = False
             MessageBox.Show("D2K_AI_AsyncCheck error!")
             Exit Sub
         End If
 
-        ' Wrap is nonzero only when a half-buffer is filled.
-        If (Wrap <> 0) Then
+        ' HalfReady is nonzero only when a half-buffer is filled.
+        If (HalfReady <> 0) Then
 
             If (index Mod 2 = 0) Then
                 ErrorCode = D2K_DASK.D2K_AI_ContVScale(m_dev, 1, data_buffer_0, voltage_array, 4000)

@@ -115,10 +115,10 @@ Partial Public Class Form1
         If Button2.Enabled Then
             Dim status As UInt32
             Dim curCount As UInt32
-            Dim ret As Short = D2K_AI_AsyncClear(m_dev, curCount, status)
+            D2K_AI_AsyncClear(m_dev, curCount, status)
         End If
         If m_dev >= 0 Then
-            Dim ret As Short = D2K_Release_Card(m_dev)
+            D2K_Release_Card(m_dev)
         End If
         Marshal.FreeHGlobal(data_buffer_0)
         Marshal.FreeHGlobal(data_buffer_1)
@@ -132,7 +132,6 @@ Partial Public Class Form1
 
         Dim BufferId0 As UShort
         Dim BufferId1 As UShort
-        Dim ProgCount As UShort
         Dim ret As Short
 
         If (count) Then
@@ -206,11 +205,11 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim status As UInt32, curCount As UInt32, ret As Short
+        Dim status As UInt32, curCount As UInt32
 
         Button2.Enabled = False
 
-        ret = D2K_AI_AsyncClearEx(m_dev, curCount, status, 1)
+        D2K_AI_AsyncClearEx(m_dev, curCount, status, 1)
         button1.Enabled = True
         index = 0
     End Sub

@@ -22,7 +22,6 @@ Public Class Form1
         Dim i, ch_idx, j As Long
         Dim last_x() As Long = New Long(3) {}
         Dim last_y() As Long = New Long(3) {}
-        Dim idx As Long
         Dim width As Long = PicScreen.Width
 
 
@@ -36,7 +35,6 @@ Public Class Form1
             g.FillRectangle(Brushes.Black, 0, 0, PicScreen.Width, PicScreen.Height)
             For j = 0 To acq_count - 1
                 ch_idx = 0
-                idx = j Mod acq_count
                 If ch_idx <> 0 Then
                     x0 = last_x(0)
                 Else

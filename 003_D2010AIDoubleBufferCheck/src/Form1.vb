@@ -25,7 +25,7 @@ Public Class Form1
 
         Dim s_pos_x(0 To 3), s_pos_y(0 To 3) As Long
 
-        Dim i, d_idx, ch_idx, x, y As Long
+        Dim i, ch_idx, x, y As Long
         Dim pic_width As Long = picScreen.Width
         Dim pic_height As Long = picScreen.Height
 
@@ -40,7 +40,6 @@ Public Class Form1
             For i = 0 To (acq_count - 1)
 
                 ch_idx = 0
-                d_idx = i Mod acq_count
                 If ch_idx <> 0 Then
                     x = s_pos_x(0)
                 Else
@@ -81,10 +80,9 @@ Public Class Form1
         picScreen.Image = New Bitmap(picScreen.Width, picScreen.Height)
     End Sub
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Dim ret As Short
         If m_dev >= 0 Then
             ' Release the card before freeing the buffers it was set up to fill.
-            ret = D2K_DASK.D2K_Release_Card(m_dev)
+            D2K_DASK.D2K_Release_Card(m_dev)
         End If
         Marshal.FreeHGlobal(data_buffer_0)
         Marshal.FreeHGlobal(data_buffer_1)
@@ -176,14 +174,13 @@ Public Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim errorcode As Short
         Dim stopped As UInteger
         Dim AccessCnt As UInteger
 
         ' Polling stops before AsyncClear so no tick scales a buffer during the clear.
         Timer1.Enabled = False
         fstop = 1
-        errorcode = D2K_DASK.D2K_AI_AsyncClear(m_dev, stopped, AccessCnt)
+        D2K_DASK.D2K_AI_AsyncClear(m_dev, stopped, AccessCnt)
         button1.Enabled = True
         index = 0
     End Sub

@@ -61,7 +61,7 @@ Partial Public Class Form1
                 Else
                     ' Spreads the points across the full width. Index 0 gives x=0 and index
                     ' acq_count-1 gives x=width.
-                    x = CLng((index * width / (acq_count - 1)))
+                    x = CLng(index * width / (acq_count - 1))
                 End If
                 ' Maps ±10 V onto the full height. With height 185 and 5 V, y = 92.5 - 46.25,
                 ' which rounds to 46.
@@ -137,43 +137,43 @@ Partial Public Class Form1
         If (count) Then
             ret = D2K_AI_EventCallBack_x64(m_dev, 0, 1, m_del)
             If ret < 0 Then
-                MessageBox.Show(("D2K_AI_EventCallBack error!"))
+                MessageBox.Show("D2K_AI_EventCallBack error!")
                 Return
             End If
         End If
 
         ret = D2K_AI_EventCallBack_x64(m_dev, 1, 1, m_del)
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_EventCallBack error!"))
+            MessageBox.Show("D2K_AI_EventCallBack error!")
             Return
         End If
 
         ret = D2K_AI_CH_Config(m_dev, -1, 1)
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_CH_Config error!"))
+            MessageBox.Show("D2K_AI_CH_Config error!")
             Return
         End If
         ret = D2K_AI_Config(m_dev, 0, 0, 0, 0, 1, 1)
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_Config error!"))
+            MessageBox.Show("D2K_AI_Config error!")
             Return
         End If
 
         ret = D2K_AI_AsyncDblBufferMode(m_dev, 255)
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_AsyncDblBufferMode error!"))
+            MessageBox.Show("D2K_AI_AsyncDblBufferMode error!")
             Return
         End If
 
         ret = D2K_AI_ContBufferSetup(m_dev, data_buffer_0, 4000, BufferId0)
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_ContBufferSetup error!"))
+            MessageBox.Show("D2K_AI_ContBufferSetup error!")
             Return
         End If
 
         ret = D2K_AI_ContBufferSetup(m_dev, data_buffer_1, 4000, BufferId1)
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_ContBufferSetup error!"))
+            MessageBox.Show("D2K_AI_ContBufferSetup error!")
             Return
         End If
         ' Restarts at zero so the first callback reads data_buffer_0.
@@ -181,7 +181,7 @@ Partial Public Class Form1
 
         ret = D2K_AI_ContReadChannel(m_dev, 0, BufferId0, 4000, 400, 400, 2)
         If (ret < 0) Then
-            MessageBox.Show(("D2K_AI_ContReadChannel error!"))
+            MessageBox.Show("D2K_AI_ContReadChannel error!")
             Return
         End If
     End Sub
@@ -196,7 +196,7 @@ Partial Public Class Form1
         End If
 
         If ret < 0 Then
-            MessageBox.Show(("D2K_AI_ContVScale error!"))
+            MessageBox.Show("D2K_AI_ContVScale error!")
             Return
         End If
         UpdatePlot()
